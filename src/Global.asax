@@ -1,0 +1,1 @@
+<%@ Application Codebehind="Global.asax.vb" Inherits="AppFormacao.Global_asax" Language="vb" %>

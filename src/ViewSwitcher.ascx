@@ -1,0 +1,4 @@
+<%@ Control Language="vb" AutoEventWireup="true" CodeBehind="ViewSwitcher.ascx.vb" Inherits="AppFormacao.ViewSwitcher" %>
+<div id="viewSwitcher">
+    <%: CurrentView %> | <a href="<%: SwitchUrl %>">Mudar para <%: AlternateView %></a>
+</div>
