@@ -107,7 +107,7 @@ Public Class Formacao
                                         cmd.Parameters("LastModifiedDate").Value = Date.Now
 
                                         cmd.ExecuteNonQuery()
-                                        Response.Redirect("~/Presencas.aspx")
+                                        Response.Redirect("~/Presencas.aspx", False)
                                     Catch ex As Exception
                                         Response.Write("CriarFormacao: " + ex.Message + " Latitude: " & Latitude & " Longitude: " & Longitude)
                                     Finally
