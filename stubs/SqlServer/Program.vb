@@ -66,17 +66,14 @@ Module Program
     Private Sub Rpc(w As BinaryWriter, m As Byte())
         Dim p = BitConverter.ToInt32(m, 0), nameLength = BitConverter.ToUInt16(m, p)
         p += If(nameLength = &HFFFF, 4, 2 + nameLength * 2) + 2
-        Dim values As New List(Of Object), names As New List(Of String)
+        Dim parameters As New Dictionary(Of String, Object), sql As String = Nothing
         While p < m.Length
-            names.Add(Encoding.Unicode.GetString(m, p + 1, m(p) * 2))
+            Dim name = Encoding.Unicode.GetString(m, p + 1, m(p) * 2)
             p += m(p) * 2 + 2
-            values.Add(Value(m, p))
+            Dim v = Value(m, p)
+            If sql Is Nothing Then sql = v Else If name <> "" Then parameters(name) = v
         End While
-        Dim parameters As New Dictionary(Of String, Object)
-        For i = 2 To names.Count - 1
-            parameters(names(i)) = values(i)
-        Next
-        Execute(w, values(0), parameters)
+        Execute(w, sql, parameters)
     End Sub
 
     ' One value of TYPE_INFO and data, for the types that SqlClient sends
@@ -84,12 +81,11 @@ Module Program
         Dim type = m(p), n As Integer
         p += 1
         Select Case type
-            Case &H26, &H68, &H6D, &H6F ' INTN, BITN, FLTN, DATETIMN
+            Case &H26, &H68, &H6F ' INTN, BITN, DATETIMN
                 n = m(p + 1)
                 p += 2 + n
                 If n = 0 Then Return Nothing
                 If type = &H68 Then Return m(p - 1) <> 0
-                If type = &H6D Then Return BitConverter.ToDouble(m, p - n)
                 If type = &H6F Then Return New DateTime(1900, 1, 1).AddDays(BitConverter.ToInt32(m, p - 8)).AddMilliseconds(BitConverter.ToInt32(m, p - 4) / 0.3)
                 Return If(n = 8, BitConverter.ToInt64(m, p - n), If(n = 4, BitConverter.ToInt32(m, p - n), If(n = 2, BitConverter.ToInt16(m, p - n), m(p - 1))))
             Case &H28 ' DATE
@@ -102,10 +98,9 @@ Module Program
                 Next
                 Return Plp(m, p)
         End Select
-        ' NVARCHAR, VARCHAR, VARBINARY
-        Dim max = BitConverter.ToUInt16(m, p)
-        p += If(type = &HA5, 2, 7)
-        Dim bytes As Byte()
+        ' NVARCHAR: maximum length and collation, then the text
+        Dim max = BitConverter.ToUInt16(m, p), bytes As Byte()
+        p += 7
         If max = &HFFFF Then
             bytes = Plp(m, p)
         Else
@@ -115,8 +110,7 @@ Module Program
             bytes = m.AsSpan(p, n).ToArray()
             p += n
         End If
-        If bytes Is Nothing OrElse type = &HA5 Then Return bytes
-        Return If(type = &HE7, Encoding.Unicode, Encoding.Latin1).GetString(bytes)
+        Return If(bytes Is Nothing, Nothing, Encoding.Unicode.GetString(bytes))
     End Function
 
     ' Partially length-prefixed bytes: a total length, then chunks up to one of length 0
@@ -147,7 +141,7 @@ Module Program
                         Done(w, If(reader.RecordsAffected < 0, 0, &H10), &HC3, reader.RecordsAffected)
                     End Using
                 End Using
-            Catch ex As SqliteException
+            Catch ex As Exception
                 w.BaseStream.SetLength(0)
                 w.Write(CByte(&HAA))
                 w.Write(CShort(15 + ex.Message.Length * 2))
