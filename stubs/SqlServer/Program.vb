@@ -156,23 +156,17 @@ Module Program
     End Sub
 
     Private Sub Results(w As BinaryWriter, reader As SqliteDataReader)
-        Dim types(reader.FieldCount - 1) As String, rows = 0
+        Dim types(reader.FieldCount - 1) As Byte, rows = 0
         w.Write(CByte(&H81))
         w.Write(CShort(reader.FieldCount))
         For i = 0 To reader.FieldCount - 1
-            types(i) = reader.GetDataTypeName(i).ToUpperInvariant()
+            Dim declared = reader.GetDataTypeName(i).ToUpperInvariant()
+            Dim info = If(declared.Contains("INT"), New Byte() {&H26, 4}, If(declared.StartsWith("BIT"), New Byte() {&H68, 1},
+                       If(declared.Contains("DATE"), New Byte() {&H6F, 8}, New Byte() {&HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})))
+            types(i) = info(0)
             w.Write(0)
             w.Write(CShort(1))
-            If types(i).Contains("INT") Then
-                w.Write(New Byte() {&H26, 4})
-            ElseIf types(i).StartsWith("BIT") Then
-                w.Write(New Byte() {&H68, 1})
-            ElseIf types(i).Contains("DATE") Then
-                w.Write(New Byte() {&H6F, 8})
-            Else
-                types(i) = "NVARCHAR"
-                w.Write(New Byte() {&HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})
-            End If
+            w.Write(info)
             w.Write(CByte(reader.GetName(i).Length))
             w.Write(reader.GetName(i).ToCharArray())
         Next
@@ -181,16 +175,16 @@ Module Program
             w.Write(CByte(&HD1))
             For i = 0 To reader.FieldCount - 1
                 Dim isNull = reader.IsDBNull(i)
-                If types(i) = "NVARCHAR" Then
+                If types(i) = &HE7 Then
                     Dim text = If(isNull, "", reader.GetString(i))
                     w.Write(CUShort(If(isNull, &HFFFF, text.Length * 2)))
                     w.Write(text.ToCharArray())
                 ElseIf isNull Then
                     w.Write(CByte(0))
-                ElseIf types(i).Contains("INT") Then
+                ElseIf types(i) = &H26 Then
                     w.Write(CByte(4))
                     w.Write(reader.GetInt32(i))
-                ElseIf types(i).StartsWith("BIT") Then
+                ElseIf types(i) = &H68 Then
                     w.Write(New Byte() {1, If(reader.GetBoolean(i), 1, 0)})
                 Else
                     Dim time = reader.GetDateTime(i)
