@@ -144,7 +144,7 @@ Module Program
             Catch ex As Exception
                 w.BaseStream.SetLength(0)
                 w.Write(CByte(&HAA))
-                w.Write(CShort(15 + ex.Message.Length * 2))
+                w.Write(CShort(14 + ex.Message.Length * 2))
                 w.Write(50000)
                 w.Write(New Byte() {1, 16})
                 w.Write(CShort(ex.Message.Length))
