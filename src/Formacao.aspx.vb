@@ -20,7 +20,7 @@ Public Class Formacao
 
     Private Sub CarregarDadosUtilizador()
         UserNomeTxt.Text = Session("UserNome")
-        If (Session("UserPhoto").ToString.Length > 0) Then
+        If (Convert.ToString(Session("UserPhoto")).Length > 0) Then
             UserImg.Attributes("src") = "data:image/jpg;base64," + Session("UserPhoto")
         End If
     End Sub
@@ -103,7 +103,7 @@ Public Class Formacao
                                         cmd.Parameters("Notes").Value = DBNull.Value
                                         cmd.Parameters("Local").Value = LocalTxt.Text
                                         cmd.Parameters("LocalCoordinates").Value = Local
-                                        cmd.Parameters("LastModifiedBy").Value = FormadorDrpLst.SelectedValue.ToLower()
+                                        cmd.Parameters("LastModifiedBy").Value = HttpContext.Current.User.Identity.GetUserId().ToLower()
                                         cmd.Parameters("LastModifiedDate").Value = Date.Now
 
                                         cmd.ExecuteNonQuery()

@@ -6,7 +6,8 @@ Imports Xunit
 ' Talks over HTTP, as a browser would, to the site that `./start test` runs.
 Public Class SiteTests
     Private Const Bruno = "9b3e7d21-4a6c-4f85-b0d2-3c1e8f5a7b22"
-    Private ReadOnly Browser As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False}) With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
+    Private ReadOnly Cookies As New Net.CookieContainer
+    Private ReadOnly Browser As New HttpClient(New HttpClientHandler With {.AllowAutoRedirect = False, .CookieContainer = Cookies}) With {.BaseAddress = New Uri("http://127.0.0.1:8080/")}
 
     ' Opens the page, then posts its form back with its hidden fields and the given name, value pairs
     Private Function PostBack(page As String, ParamArray fields() As String) As HttpResponseMessage
@@ -61,6 +62,9 @@ Public Class SiteTests
         Assert.Contains("src=""data:image/jpg;base64,/9j/", page)
         Assert.Equal({"Excel Avan&#231;ado", "Primeiros Socorros", "Ana Sousa", "Bruno Costa", "carla.matos@formacao.pt"},
                      Regex.Matches(page, "<option value=""[^""]+"">([^<]+)<").Select(Function(m) m.Groups(1).Value))
+        ' Still signed in after the session is lost
+        Cookies.GetCookies(Browser.BaseAddress)("ASP.NET_SessionId").Expired = True
+        Assert.Contains("Bruno Costa", Browser.GetStringAsync("Formacao.aspx").Result)
     End Sub
 
     <Fact>
